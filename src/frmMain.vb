@@ -50,7 +50,7 @@ Public Class frmMain
         ErrStr = ""
         '1. 取文件名
         LabelMemoText = "正在下载" & Path.GetFileName(Filename)
-        Me.Label_Message.BeginInvoke(New System.EventHandler(AddressOf SetMessageText), LabelMemoText)
+        Me.Label_Message.BeginInvoke(New System.EventHandler(AddressOf SetMessageText), LabelMemoText, EventArgs.Empty)
 
         Dim fs As FileStream     '声明类
         Dim buf() As Byte
@@ -95,8 +95,8 @@ Public Class frmMain
                         If stext <> "" Then
                             Me.LabelMemoText = Me.LabelMemoText & " 下载速度：" & stext
                         End If
-                        Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText)
-                        Me.ProgressBar1.BeginInvoke(New System.EventHandler(AddressOf ProgressBar), FormatNumber(preD / iFileSize * 100, 0))
+                        Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText, EventArgs.Empty)
+                        Me.ProgressBar1.BeginInvoke(New System.EventHandler(AddressOf ProgressBar), FormatNumber(preD / iFileSize * 100, 0), EventArgs.Empty)
                     Else
                         Exit While
                     End If
@@ -114,11 +114,11 @@ Public Class frmMain
         End Try
         If rv = True Then '下载成功
             LabelMemoText = Path.GetFileName(Filename) & "下载完成"
-            Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText)
-            Me.Label_Message.BeginInvoke(New System.EventHandler(AddressOf SetMessageText), LabelMemoText)
+            Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText, EventArgs.Empty)
+            Me.Label_Message.BeginInvoke(New System.EventHandler(AddressOf SetMessageText), LabelMemoText, EventArgs.Empty)
         Else
             LabelMemoText = Path.GetFileName(Filename) & "下载失败"
-            Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText)
+            Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText, EventArgs.Empty)
         End If
         Return rv
     End Function
@@ -136,7 +136,7 @@ Public Class frmMain
         End Try
     End Function
     Public Sub UpdateSoft()
-        Me.Button1.BeginInvoke(New System.EventHandler(AddressOf Set_Button1_Disable), "")
+        Me.Button1.BeginInvoke(New System.EventHandler(AddressOf Set_Button1_Disable), "", EventArgs.Empty)
         Dim url As String = ""   '下载;url地址
         Dim updateFolder As String = Application.StartupPath & "\Update\"
 
@@ -157,7 +157,7 @@ Public Class frmMain
             If Not IsInsideFolder(updateFolder, updatefile) Then
                 downOK = False
                 LabelMemoText = "下载更新失败，请稍后再试！"
-                Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText)
+                Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText, EventArgs.Empty)
                 Exit For
             End If
 
@@ -169,13 +169,13 @@ Public Class frmMain
             downOK = DownLoadFile(url, updatefile)
             If downOK = False Then
                 LabelMemoText = "下载更新失败，请稍后再试！"
-                Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText)
+                Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText, EventArgs.Empty)
                 Exit For
             End If
         Next i
         If downOK Then '下载成功，替换文件
             LabelMemoText = "正在更新文件..."
-            Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText)
+            Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText, EventArgs.Empty)
             For i = 1 To UBound(UpdateList)
                 Dim updatestr() As String = Split(UpdateList(i), ",")
 
@@ -211,11 +211,11 @@ Public Class frmMain
 
             Next i
             LabelMemoText = "更新完成！"
-            Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText)
+            Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText, EventArgs.Empty)
 
             AssemblyVersion = FileVersionInfo.GetVersionInfo(Application.StartupPath + "\brisavex.exe").FileVersion   '获取、更新系统版本号
-            Me.Label_AssemblyVersion.BeginInvoke(New System.EventHandler(AddressOf SetLabel_AssemblyVersionText), AssemblyVersion)
-            Me.Button1.BeginInvoke(New System.EventHandler(AddressOf Set_Button1_Enable), "")   '更新完成，更新按钮设置为可选，启动刚升级的软件
+            Me.Label_AssemblyVersion.BeginInvoke(New System.EventHandler(AddressOf SetLabel_AssemblyVersionText), AssemblyVersion, EventArgs.Empty)
+            Me.Button1.BeginInvoke(New System.EventHandler(AddressOf Set_Button1_Enable), "", EventArgs.Empty)   '更新完成，更新按钮设置为可选，启动刚升级的软件
 
         End If
 
