@@ -52,7 +52,7 @@ Public Class frmMain
         LabelMemoText = "正在下载" & Path.GetFileName(Filename)
         Me.Label_Message.BeginInvoke(New System.EventHandler(AddressOf SetMessageText), LabelMemoText, EventArgs.Empty)
 
-        Dim fs As FileStream     '声明类
+        Dim fs As FileStream = Nothing     '声明类
         Dim buf() As Byte
         Dim s As Stream
         Dim size As Integer
@@ -111,6 +111,9 @@ Public Class frmMain
             ErrStr = ex.ToString()
             ErrStr = "服务器无法访问，请稍后再试！"
             rv = False
+        Finally
+            If fs IsNot Nothing Then fs.Close()
+            If Word IsNot Nothing Then Word.Close()
         End Try
         If rv = True Then '下载成功
             LabelMemoText = Path.GetFileName(Filename) & "下载完成"
