@@ -195,10 +195,10 @@ Public Class frmMain
                     If File.Exists(updateFilePath2) Then
                         Dim ifile As Integer = 1
                         While True
-                            If File.Exists(Replace(updateFilePath, ".", "_") & ".old" & ifile) Then
+                            If File.Exists(Application.StartupPath & "\" & Replace(updatestr(1), ".", "_") & ".old" & ifile) Then
                                 ifile = ifile + 1
                             Else
-                                File.Move(updateFilePath, Replace(updateFilePath, ".", "_") & ".old" & ifile)
+                                File.Move(updateFilePath, Application.StartupPath & "\" & Replace(updatestr(1), ".", "_") & ".old" & ifile)
                                 Exit While
                             End If
                         End While
