@@ -209,11 +209,11 @@ Public Class frmMain
                         File.Move(updateFilePath2, updateFilePath)
                     End If
                 Catch ex As Exception
-
+                    downOK = False
                 End Try
 
             Next i
-            LabelMemoText = "更新完成！"
+            LabelMemoText = IIf(downOK, "更新完成！", "更新文件失败！")
             Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText, EventArgs.Empty)
 
             AssemblyVersion = FileVersionInfo.GetVersionInfo(Application.StartupPath + "\brisavex.exe").FileVersion   '获取、更新系统版本号

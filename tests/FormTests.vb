@@ -100,6 +100,24 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub UpgradeSaysSoWhenAFileCannotBeSwappedIn()
+        Dim served As String = Path.Combine("site", "extra.txt")
+        File.WriteAllText(served, "extra")
+        Directory.CreateDirectory("extra.txt")
+        Try
+            Using form As frmMain = ShowForm()
+                form.Button1.PerformClick()
+                WaitFor(Function() form.Button1.Text = "启动程序")
+                Assert.Equal("更新文件失败！", form.StatusStrip1.Items(0).Text)
+            End Using
+        Finally
+            File.Delete(served)
+            File.Delete(Path.Combine("Update", "extra.txt"))
+            Directory.Delete("extra.txt")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ExitClosesTheForm()
         Using form As frmMain = ShowForm()
             form.Button2.PerformClick()
