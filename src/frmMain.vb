@@ -262,6 +262,8 @@ Public Class frmMain
             If AssemblyVersion <> NewVersion And NewVersion <> "" Then
                 Me.t = New System.Threading.Thread(AddressOf UpdateSoft)
                 t.Start()
+            ElseIf NewVersion = "" Then
+                MsgBox("服务器无法访问，请稍后再试！")
             Else
                 MsgBox("您现在已经是最新版本，无需更新！")
             End If

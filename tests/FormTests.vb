@@ -53,6 +53,22 @@ Public Class FormTests
         Return If(File.Exists("standin.log"), File.ReadAllText("standin.log"), "")
     End Function
 
+    ' Clicks the button and returns the text of the message box that the click shows (Mono's MessageBoxForm keeps it in msgbox_text).
+    Private Shared Function MessageOfClick(ByVal button As Button) As String
+        Dim message As String = Nothing
+        Using closer As New Timer With {.Interval = 100}
+            AddHandler closer.Tick, Sub()
+                                        Dim box As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(shown) TypeOf shown IsNot frmMain)
+                                        If box Is Nothing Then Return
+                                        message = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
+                                        box.Close()
+                                    End Sub
+            closer.Start()
+            button.PerformClick()
+        End Using
+        Return message
+    End Function
+
     Private Shared Function ShowForm() As frmMain
         Dim form As New frmMain()
         form.Show()
@@ -64,6 +80,18 @@ Public Class FormTests
         Using form As frmMain = ShowForm()
             Assert.Equal("1.0.0.1", form.Label_AssemblyVersion.Text)
             Assert.Equal("1.0.0.2", form.Label_NewVersion.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UpgradeSaysSoWhenTheSiteCannotBeReached()
+        Dim closed As New TcpListener(IPAddress.Loopback, 0)
+        closed.Start()
+        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(closed.LocalEndpoint, IPEndPoint).Port)
+        closed.Stop()
+        Using form As frmMain = ShowForm()
+            Assert.Equal("服务器无法访问，请稍后再试！", MessageOfClick(form.Button1))
+            Assert.Equal("升级", form.Button1.Text)
         End Using
     End Sub
 
