@@ -16,10 +16,7 @@ Public Class FormTests
         Environment.CurrentDirectory = Application.StartupPath
         installedBytes = File.ReadAllBytes(installed)
         File.Delete("standin.log")
-        Dim free As New TcpListener(IPAddress.Loopback, 0)
-        free.Start()
-        Dim port As Integer = CType(free.LocalEndpoint, IPEndPoint).Port
-        free.Stop()
+        Dim port As Integer = FreePort()
         site = Process.Start(New ProcessStartInfo("mono", "updatesite.exe " & port & " site") With {.UseShellExecute = False})
         WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", port)
         WaitFor(Function() SiteAnswers(port))
@@ -29,6 +26,15 @@ Public Class FormTests
         site.Kill()
         File.WriteAllBytes(installed, installedBytes)
     End Sub
+
+    ' A port on this machine that nothing listens on.
+    Private Shared Function FreePort() As Integer
+        Dim free As New TcpListener(IPAddress.Loopback, 0)
+        free.Start()
+        Dim port As Integer = CType(free.LocalEndpoint, IPEndPoint).Port
+        free.Stop()
+        Return port
+    End Function
 
     Private Shared Function SiteAnswers(ByVal port As Integer) As Boolean
         Try
@@ -85,10 +91,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub UpgradeSaysSoWhenTheSiteCannotBeReached()
-        Dim closed As New TcpListener(IPAddress.Loopback, 0)
-        closed.Start()
-        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(closed.LocalEndpoint, IPEndPoint).Port)
-        closed.Stop()
+        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", FreePort())
         Using form As frmMain = ShowForm()
             Assert.Equal("服务器无法访问，请稍后再试！", MessageOfClick(form.Button1))
             Assert.Equal("升级", form.Button1.Text)
