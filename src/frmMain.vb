@@ -40,8 +40,8 @@ Public Class frmMain
         Me.Button1.Enabled = False
     End Sub
     Public Function DownLoadFile(ByVal DownLoadUrl As String, ByVal Filename As String) As Boolean
-        Dim Dhunter As HttpWebRequest = WebRequest.Create(DownLoadUrl)
-        Dim Word As HttpWebResponse = Nothing
+        Dim oRequest As HttpWebRequest = WebRequest.Create(DownLoadUrl)
+        Dim oResponse As HttpWebResponse = Nothing
         Dim rv As Boolean = True        '默认返?成功
         Dim pre As DateTime = Now
         Dim preD As Long = 0
@@ -57,15 +57,15 @@ Public Class frmMain
         Dim s As Stream
         Dim size As Integer
         Try
-            Word = Dhunter.GetResponse()
+            oResponse = oRequest.GetResponse()
             '2.打开
             fs = New FileStream(Filename, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite)
-            iFileSize = Word.ContentLength
+            iFileSize = oResponse.ContentLength
             If iFileSize > 0 Then
                 ReDim buf(1023)
                 '3.写文件
                 '*****************************************************************
-                s = Word.GetResponseStream
+                s = oResponse.GetResponseStream
                 '下载过程
                 '  *****************************************************************
                 While True
@@ -113,7 +113,7 @@ Public Class frmMain
             rv = False
         Finally
             If fs IsNot Nothing Then fs.Close()
-            If Word IsNot Nothing Then Word.Close()
+            If oResponse IsNot Nothing Then oResponse.Close()
         End Try
         If rv = True Then '下载成功
             LabelMemoText = Path.GetFileName(Filename) & "下载完成"
