@@ -45,7 +45,7 @@ Public Class frmMain
         Dim rv As Boolean = True        '默认返?成功
         Dim pre As DateTime = Now
         Dim preD As Long = 0
-        Dim Interval As Long = 0
+        Dim bytesPerSecond As Long = 0
         Dim iFileSize As Long = 0
         ErrStr = ""
         '1. 取文件名
@@ -74,21 +74,21 @@ Public Class frmMain
                         preD = preD + size
                         '>30秒
                         If Now.Subtract(pre).TotalSeconds > 30 Then
-                            Interval = preD / Now.Subtract(pre).TotalSeconds
+                            bytesPerSecond = preD / Now.Subtract(pre).TotalSeconds
                             '速度小于1k
-                            If Interval < 1024 Then
+                            If bytesPerSecond < 1024 Then
                                 rv = False
                                 ErrStr = "下载速度小于1KB "
                                 Exit While
                             End If
                         End If
                         fs.Write(buf, 0, size)
-                        Dim iSpeed As Integer = DateDiff(DateInterval.Second, DownLoadTime, Now)    '用into取整 （单位：秒）
-                        Dim ispeedText As Decimal = 0
+                        Dim iSeconds As Integer = DateDiff(DateInterval.Second, DownLoadTime, Now)    '用Integer取整 （单位：秒）
+                        Dim kbPerSecond As Decimal = 0
                         Dim stext As String = ""
-                        If iSpeed > 0 Then
-                            ispeedText = (preD / iSpeed / 1024)        '速度（-1/秒） 
-                            stext = FormatNumber(ispeedText, 2) & "K/秒"
+                        If iSeconds > 0 Then
+                            kbPerSecond = (preD / iSeconds / 1024)        '速度（K/秒） 
+                            stext = FormatNumber(kbPerSecond, 2) & "K/秒"
                         End If
 
                         Me.LabelMemoText = preD & "/" & iFileSize & "字节(" & FormatNumber(iFileSize / 1024 / 1024, 2) & "M" & ")"
