@@ -24,7 +24,7 @@ Public Class frmMain
         Me.Label_Message.Text = sender.ToString()
     End Sub
     '线程 ProgressBar 事件
-    Private Sub ProgressBar(ByVal sender As Object, _
+    Private Sub SetProgressBar(ByVal sender As Object, _
    ByVal e As EventArgs)
         Me.ProgressBar1.Value = CInt(sender.ToString())
     End Sub
@@ -96,7 +96,7 @@ Public Class frmMain
                             Me.LabelMemoText = Me.LabelMemoText & " 下载速度：" & stext
                         End If
                         Me.StatusStrip1.BeginInvoke(New System.EventHandler(AddressOf SetStatusText), LabelMemoText, EventArgs.Empty)
-                        Me.ProgressBar1.BeginInvoke(New System.EventHandler(AddressOf ProgressBar), FormatNumber(preD / iFileSize * 100, 0), EventArgs.Empty)
+                        Me.ProgressBar1.BeginInvoke(New System.EventHandler(AddressOf SetProgressBar), FormatNumber(preD / iFileSize * 100, 0), EventArgs.Empty)
                     Else
                         Exit While
                     End If
