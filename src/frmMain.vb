@@ -183,8 +183,8 @@ Public Class frmMain
                 Dim updatestr() As String = Split(UpdateList(i), ",")
 
                 Dim updateFilePath = Application.StartupPath & "\" & updatestr(1)
-                Dim updateFilePath2 = Application.StartupPath & "\Update\" & updatestr(1)
-                If Not IsInsideFolder(Application.StartupPath & "\Update\", updateFilePath2) OrElse Not IsInsideFolder(Application.StartupPath, updateFilePath) Then
+                Dim downloadedFilePath = Application.StartupPath & "\Update\" & updatestr(1)
+                If Not IsInsideFolder(Application.StartupPath & "\Update\", downloadedFilePath) OrElse Not IsInsideFolder(Application.StartupPath, updateFilePath) Then
                     Continue For
                 End If
                 Try
@@ -192,7 +192,7 @@ Public Class frmMain
                         File.Delete(updateFilePath)
                     End If
                 Catch ex As Exception
-                    If File.Exists(updateFilePath2) Then
+                    If File.Exists(downloadedFilePath) Then
                         Dim ifile As Integer = 1
                         While True
                             If File.Exists(Application.StartupPath & "\" & Replace(updatestr(1), ".", "_") & ".old" & ifile) Then
@@ -205,8 +205,8 @@ Public Class frmMain
                     End If
                 End Try
                 Try
-                    If File.Exists(updateFilePath2) Then
-                        File.Move(updateFilePath2, updateFilePath)
+                    If File.Exists(downloadedFilePath) Then
+                        File.Move(downloadedFilePath, updateFilePath)
                     End If
                 Catch ex As Exception
                     downOK = False
