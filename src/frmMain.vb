@@ -183,8 +183,8 @@ Public Class frmMain
                 Dim updatestr() As String = Split(UpdateList(i), ",")
 
                 Dim updateFilePath = Application.StartupPath & "\" & updatestr(1)
-                Dim downloadedFilePath = Application.StartupPath & "\Update\" & updatestr(1)
-                If Not IsInsideFolder(Application.StartupPath & "\Update\", downloadedFilePath) OrElse Not IsInsideFolder(Application.StartupPath, updateFilePath) Then
+                Dim downloadedFilePath = updateFolder & updatestr(1)
+                If Not IsInsideFolder(updateFolder, downloadedFilePath) OrElse Not IsInsideFolder(Application.StartupPath, updateFilePath) Then
                     Continue For
                 End If
                 Try
