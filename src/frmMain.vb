@@ -42,7 +42,7 @@ Public Class frmMain
     Public Function DownLoadFile(ByVal DownLoadUrl As String, ByVal Filename As String) As Boolean
         Dim oRequest As HttpWebRequest = WebRequest.Create(DownLoadUrl)
         Dim oResponse As HttpWebResponse = Nothing
-        Dim rv As Boolean = True        '默认返?成功
+        Dim rv As Boolean = True        '默认返回成功
         Dim pre As DateTime = Now
         Dim preD As Long = 0
         Dim bytesPerSecond As Long = 0
