@@ -194,11 +194,12 @@ Public Class frmMain
                 Catch ex As Exception
                     If File.Exists(downloadedFilePath) Then
                         Dim ifile As Integer = 1
+                        Dim oldFilePath As String = Application.StartupPath & "\" & Replace(updatestr(1), ".", "_") & ".old"
                         While True
-                            If File.Exists(Application.StartupPath & "\" & Replace(updatestr(1), ".", "_") & ".old" & ifile) Then
+                            If File.Exists(oldFilePath & ifile) Then
                                 ifile = ifile + 1
                             Else
-                                File.Move(updateFilePath, Application.StartupPath & "\" & Replace(updatestr(1), ".", "_") & ".old" & ifile)
+                                File.Move(updateFilePath, oldFilePath & ifile)
                                 Exit While
                             End If
                         End While
